@@ -16,10 +16,10 @@ Partial Public Class frmSearchSummary
             ' Timer counts seconds since midnight, so a search that runs past midnight gives a
             ' negative difference and the label is left as it was. For example, a start of 86390
             ' and a current value of 10 give -86380.
-            If CLng(Timer) - lngStartTime > 0 Then
+            If CLng(DateAndTime.Timer) - lngStartTime > 0 Then
                 ' In VB the subtraction binds tighter than the concatenation. With a start of 3600
                 ' and a current value of 3725, this shows "Timer: 125 seconds. ".
-                lblQueryTime.Text = "Timer: " & CLng(Timer) - lngStartTime & " seconds. "
+                lblQueryTime.Text = "Timer: " & CLng(DateAndTime.Timer) - lngStartTime & " seconds. "
             End If
 
             lblStatus.Text = "Status: Search Cancelled."
@@ -402,8 +402,8 @@ Partial Public Class frmSearchSummary
 
             ' The start time is captured here, so the label first reads 0 seconds. CancelAsync
             ' measures elapsed time from this value.
-            lngStartTime = CLng(Timer)
-            lblQueryTime.Text = "Timer: " & CLng(Timer) - lngStartTime & " seconds. "
+            lngStartTime = CLng(DateAndTime.Timer)
+            lblQueryTime.Text = "Timer: " & CLng(DateAndTime.Timer) - lngStartTime & " seconds. "
 
             ' A tempdb repository uses its own setup script. Either way, the <<PROJECTID>> token
             ' is replaced with the current project ID.

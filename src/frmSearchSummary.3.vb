@@ -9,10 +9,7 @@ Partial Public Class frmSearchSummary
 
     'variables to store search duration of each database object
 
-    Dim intTableCount As Integer
-
     'variable that stores search time
-    Dim boolIncludeTables As Boolean
 
     'Limit User Control
 
@@ -130,7 +127,7 @@ Partial Public Class frmSearchSummary
                         Exit Sub
                     Else
                         'Start the search and reset the start time
-                        lngStartTime = CLng(Timer)
+                        lngStartTime = CLng(DateAndTime.Timer)
                         boolScheduledRunStarted = True
                         ' The time limit is counted from the actual start, not from when the
                         ' search was scheduled.
@@ -138,7 +135,7 @@ Partial Public Class frmSearchSummary
                     End If
                 End If
             Else
-                lblQueryTime.Text = "Timer: " & (CLng(Timer) - lngStartTime) & " seconds. "
+                lblQueryTime.Text = "Timer: " & (CLng(DateAndTime.Timer) - lngStartTime) & " seconds. "
             End If
 
             'Check if there is another query running, pause until previous query is finished. 
@@ -147,7 +144,7 @@ Partial Public Class frmSearchSummary
                 ProgressBar1.Visible = True
                 ProgressBar1.Value = 1
                 lblStatus.Text = "Status: Collecting information..."
-                lblQueryTime.Text = "Timer: " & (CLng(Timer) - lngStartTime) & " seconds. "
+                lblQueryTime.Text = "Timer: " & (CLng(DateAndTime.Timer) - lngStartTime) & " seconds. "
 
                 If gstrRepositoryDatabaseName = "tempdb" Then
                     ' The project ID is spliced into the SQL text by string replacement, not
@@ -210,7 +207,7 @@ Partial Public Class frmSearchSummary
                 ' once and hands off to the next.
                 Timer1.Enabled = False
                 ProgressBar1.Visible = False
-                lblQueryTime.Text = "Timer: " & (CLng(Timer) - lngStartTime) & " seconds. "
+                lblQueryTime.Text = "Timer: " & (CLng(DateAndTime.Timer) - lngStartTime) & " seconds. "
                 lblStatus.Text = "Status: Calculating workflow..."
 
                 'Timer 2 will execute the next set of SQL statements
@@ -411,7 +408,7 @@ Partial Public Class frmSearchSummary
                 ProgressBar1.Visible = True
 
             End If
-            lblQueryTime.Text = "Timer: " & (CLng(Timer) - lngStartTime) & " seconds. "
+            lblQueryTime.Text = "Timer: " & (CLng(DateAndTime.Timer) - lngStartTime) & " seconds. "
 
         Catch ex As Exception
             ' Every stage timer is stopped on error, so the chain of stages ends here.

@@ -30,15 +30,15 @@ Partial Public Class frmSearchSummary
             Dim strScanList As String
 
             'Update the caption with the query time in seconds at the start of the query
-            lblQueryTime.Text = "Timer: " & CLng(Timer) - lngStartTime & " seconds. "
+            lblQueryTime.Text = "Timer: " & CLng(DateAndTime.Timer) - lngStartTime & " seconds. "
 
             'Update the caption with the predicated query completion time
-            If lngEstimateEndTime > CLng(Timer) Then
+            If lngEstimateEndTime > CLng(DateAndTime.Timer) Then
                 ' The & operator binds looser than -, so the subtraction is done before the text
                 ' is joined. With an end time of 36300 and Timer at 36125 this shows "Estimated
                 ' Time Left: 175 seconds". Once the end time is reached the label is hidden rather
                 ' than showing zero or a negative number.
-                lblEstimate.Text = "Estimated Time Left: " & lngEstimateEndTime - CLng(Timer) & " seconds"
+                lblEstimate.Text = "Estimated Time Left: " & lngEstimateEndTime - CLng(DateAndTime.Timer) & " seconds"
 
                 'Force the control to be visible before sending updates
                 lblEstimate.Visible = True
@@ -575,7 +575,7 @@ Partial Public Class frmSearchSummary
                 ProgressBar1.Visible = False
 
                 'Update the caption with the query time in seconds at the end of the query
-                lblQueryTime.Text = "Timer: " & CLng(Timer) - lngStartTime & " seconds. "
+                lblQueryTime.Text = "Timer: " & CLng(DateAndTime.Timer) - lngStartTime & " seconds. "
 
                 'Update the caption with the predicated query completion time
                 lblEstimate.Text = ""
@@ -636,7 +636,7 @@ Partial Public Class frmSearchSummary
             Me.ProgressBar1.Visible = False
 
             'Update the caption with the query time in seconds at the end of the query
-            lblQueryTime.Text = "Timer: " & CLng(Timer) - lngStartTime & " seconds. "
+            lblQueryTime.Text = "Timer: " & CLng(DateAndTime.Timer) - lngStartTime & " seconds. "
             MsgBox("Unexpected Error - " & Err.Description, MsgBoxStyle.Critical)
             gLogError(Me.Name, strPrevSQL)
         Finally

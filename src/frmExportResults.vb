@@ -1,0 +1,51 @@
+''' <summary>
+''' Asks where and how to save the search summaries. OK fills the export globals that the
+''' summary's TimerExport reads; Cancel leaves them as they were.
+''' </summary>
+Public Class frmExportResults
+
+    Private Sub frmExportResults_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim strSQL As String = "SELECT d.name FROM sys.databases d ORDER BY d.name;"
+        Try
+            txtFileSpec.Text = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "SearchSummary.txt")
+            Dim objReader As SqlDataReader = gExecuteQueryAndReturnDataReader(0, strSQL, gconnRepository, False, 60)
+            While objReader.Read
+                cmbDatabase.Items.Add(objReader(0).ToString)
+            End While
+            objReader.Close()
+            If cmbDatabase.Items.Count > 0 Then cmbDatabase.SelectedIndex = 0
+        Catch ex As Exception
+            MsgBox("Unexpected Error - " & Err.Description, MsgBoxStyle.Critical)
+            gLogError(Me.Name, strSQL)
+        End Try
+    End Sub
+
+    Private Sub btnBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
+        Using dlgSave As New SaveFileDialog
+            dlgSave.FileName = txtFileSpec.Text
+            If dlgSave.ShowDialog(Me) = DialogResult.OK Then txtFileSpec.Text = dlgSave.FileName
+        End Using
+    End Sub
+
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+        If rdoDelimitedFile.Checked Then
+            gstrExportFormat = "DelimitedFile"
+        ElseIf rdoFixedLengthFile.Checked Then
+            gstrExportFormat = "FixedLengthFile"
+        ElseIf rdoDatabaseTables.Checked Then
+            gstrExportFormat = "DatabaseTables"
+        Else
+            gstrExportFormat = "XMLFile"
+        End If
+        gstrExportFileSpec = txtFileSpec.Text
+        gboolExportOneFile = chkOneFile.Checked
+        gstrExportFieldDelimiter = txtFieldDelimiter.Text
+        'Every written line ends with the system's line break, so that is the record delimiter
+        gstrExportRecordDelimiter = Environment.NewLine
+        gstrExportReplaceDelimiter = txtReplaceDelimiter.Text
+        gboolExportIncludeColumnHeader = chkIncludeColumnHeader.Checked
+        gstrSaveToDatabaseName = cmbDatabase.Text
+        Me.DialogResult = DialogResult.OK
+    End Sub
+
+End Class
