@@ -7,6 +7,7 @@ Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             gOpenRepository(My.Settings.RepositoryConnectionString)
+            ListSearches()
         Catch ex As Exception
             MsgBox("Unexpected Error - " & Err.Description, MsgBoxStyle.Critical)
             gLogError(Me.Name, "")

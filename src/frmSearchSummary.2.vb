@@ -316,7 +316,7 @@ Partial Public Class frmSearchSummary
                 .Columns(11).Visible = False
                 .Columns(12).Visible = False
 
-                .Columns(0).Width = 0
+                .Columns(0).Width = .Columns(0).MinimumWidth
                 ' Widths are a share of the grid width less 3. For a grid 800 wide, column 1 gets
                 ' 0.075 * 800 - 3 = 57 and column 4 gets 237. The shares for columns 1 to 6 add up
                 ' to 1.0, but columns 5 and 6 are hidden.
@@ -326,12 +326,12 @@ Partial Public Class frmSearchSummary
                 .Columns(4).Width = 0.3 * .Width - 3
                 .Columns(5).Width = 0.15 * .Width - 3
                 .Columns(6).Width = 0.2 * .Width - 3
-                .Columns(7).Width = 0
-                .Columns(8).Width = 0
-                .Columns(9).Width = 0
-                .Columns(10).Width = 0
-                .Columns(11).Width = 0
-                .Columns(12).Width = 0
+                .Columns(7).Width = .Columns(7).MinimumWidth
+                .Columns(8).Width = .Columns(8).MinimumWidth
+                .Columns(9).Width = .Columns(9).MinimumWidth
+                .Columns(10).Width = .Columns(10).MinimumWidth
+                .Columns(11).Width = .Columns(11).MinimumWidth
+                .Columns(12).Width = .Columns(12).MinimumWidth
                 .SelectionMode = DataGridViewSelectionMode.FullRowSelect
                 .MultiSelect = True
             End With
@@ -368,19 +368,19 @@ Partial Public Class frmSearchSummary
                 .Columns(11).Visible = False
                 .Columns(12).Visible = False
 
-                .Columns(0).Width = 0
+                .Columns(0).Width = .Columns(0).MinimumWidth
                 .Columns(1).Width = 0.075 * .Width - 3
                 .Columns(2).Width = 0.175 * .Width - 3
                 .Columns(3).Width = 0.1 * .Width - 3
                 .Columns(4).Width = 0.3 * .Width - 3
                 .Columns(5).Width = 0.15 * .Width - 3
                 .Columns(6).Width = 0.2 * .Width - 3
-                .Columns(7).Width = 0
-                .Columns(8).Width = 0
-                .Columns(9).Width = 0
-                .Columns(10).Width = 0
-                .Columns(11).Width = 0
-                .Columns(12).Width = 0
+                .Columns(7).Width = .Columns(7).MinimumWidth
+                .Columns(8).Width = .Columns(8).MinimumWidth
+                .Columns(9).Width = .Columns(9).MinimumWidth
+                .Columns(10).Width = .Columns(10).MinimumWidth
+                .Columns(11).Width = .Columns(11).MinimumWidth
+                .Columns(12).Width = .Columns(12).MinimumWidth
                 .SelectionMode = DataGridViewSelectionMode.FullRowSelect
                 .MultiSelect = True
 

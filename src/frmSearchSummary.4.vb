@@ -215,4 +215,17 @@ Partial Public Class frmSearchSummary
             gLogError(Me.Name, strSQLCode)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' waitHandles with a never-signalled handle in each slot that has no query out, so WaitAny
+    ''' returns only a slot whose result is still to be read.
+    ''' </summary>
+    Private Function PendingWaitHandles() As System.Threading.WaitHandle()
+        Dim boolPending() As Boolean = {boolCheckForAsyncResults0, boolCheckForAsyncResults1, boolCheckForAsyncResults2, boolCheckForAsyncResults3, boolCheckForAsyncResults4, boolCheckForAsyncResults5}
+        Dim waitHandlesPending(UBound(waitHandles)) As System.Threading.WaitHandle
+        For intSlot As Integer = 0 To UBound(waitHandles)
+            waitHandlesPending(intSlot) = If(boolPending(intSlot), waitHandles(intSlot), New System.Threading.ManualResetEvent(False))
+        Next
+        Return waitHandlesPending
+    End Function
 End Class

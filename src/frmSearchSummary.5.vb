@@ -201,7 +201,7 @@ Partial Public Class frmSearchSummary
             If boolCheckForAsyncResults0 = True Or boolCheckForAsyncResults1 = True Or boolCheckForAsyncResults2 = True Or boolCheckForAsyncResults3 = True Or boolCheckForAsyncResults4 = True Or boolCheckForAsyncResults5 = True Then
                 'Checks for all running queries that are currently done processing and grab their results.
 
-                asyncresultCurrent = WaitHandle.WaitAny(waitHandles, 10, False)
+                asyncresultCurrent = WaitHandle.WaitAny(PendingWaitHandles(), 10, False)
 
 
                 ' WaitAny returns the position of a signalled handle in waitHandles, so

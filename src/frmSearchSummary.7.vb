@@ -272,7 +272,7 @@ Partial Public Class frmSearchSummary
                 Dim intEventIndex As Integer
 
                 'Wait for an event, at most 10 milliseconds
-                intEventIndex = System.Threading.WaitHandle.WaitAny(waitHandles, 10, False)
+                intEventIndex = System.Threading.WaitHandle.WaitAny(PendingWaitHandles(), 10, False)
 
                 'Branch based on the event
                 Select Case intEventIndex

@@ -1,1 +1,7 @@
--- BuildQueryForExistence
+-- Each object's search condition (its columns of the searched kind against the definition in
+-- SearchProject p, and with a date filter its date columns too) and its existence query.
+UPDATE SearchObject SET SearchCondition = (SELECT STRING_AGG(CONCAT('o.[', c.ColumnName, CASE c.ColumnKind WHEN 'Text' THEN '] LIKE p.SearchPattern' WHEN 'Number' THEN '] BETWEEN p.NumberFrom AND p.NumberTo' ELSE '] BETWEEN p.DateFrom AND p.DateTo' END), ' OR ') FROM SearchColumn c, SearchProject p WHERE p.ProjectID = SearchObject.ProjectID AND c.ProjectID = SearchObject.ProjectID AND c.DBObjectID = SearchObject.DBObjectID AND c.ColumnKind = p.SearchType) WHERE ProjectID = <<PROJECTID>>;
+UPDATE SearchObject SET SearchCondition = CONCAT('(', SearchCondition, ') AND (', COALESCE((SELECT STRING_AGG(CONCAT('o.[', c.ColumnName, '] BETWEEN p.DateFrom AND p.DateTo'), ' OR ') FROM SearchColumn c WHERE c.ProjectID = SearchObject.ProjectID AND c.DBObjectID = SearchObject.DBObjectID AND c.ColumnKind = 'Date'), '1 = 0'), ')')
+WHERE ProjectID = <<PROJECTID>> AND SearchCondition IS NOT NULL AND EXISTS (SELECT 1 FROM SearchProject p WHERE p.ProjectID = <<PROJECTID>> AND p.DateFilter = 1 AND p.SearchType <> 'Date');
+UPDATE SearchObject SET ExistQuery = CONCAT('SELECT CASE WHEN EXISTS (SELECT 1 FROM [', DatabaseName, '].[', OwnerName, '].[', ObjectName, '] o, SearchProject p WHERE p.ProjectID = ', ProjectID, ' AND (', SearchCondition, ')) THEN 1 ELSE 0 END')
+WHERE ProjectID = <<PROJECTID>> AND SearchCondition IS NOT NULL;
