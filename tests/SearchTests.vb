@@ -102,10 +102,17 @@ Public Class SearchTests
     End Sub
 
     <Fact>
-    Public Sub SecondSearchGetsRecordedDurationsAsEstimates()
-        Search(AddressOf SearchText, "lt_shop")
+    Public Sub LaterSearchGetsTheRecordedDurationsOfEachStage()
+        RunSql("DELETE FROM SQLLocatorRepository.ExecutionEstimate WHERE DatabaseName = 'lt_shop'")
         Dim frmSummary = Search(AddressOf SearchText, "lt_shop")
-        Assert.All(frmSummary.grdFound.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.Matches("^\d+$", r.Cells(10).Value.ToString))
+        ClickAndWait(frmSummary, frmSummary.btnGetRowCounts)
+        frmSummary.grdFound.SelectAll()
+        AnswerDialogs({"Close"}, New Dictionary(Of String, Action(Of Form)) From {{"frmSelectTablesForData", Sub(f) Return}})
+        frmSummary.btnGetData.PerformClick()
+        frmSummary = Search(AddressOf SearchText, "lt_shop")
+        For Each intCell As Integer In {10, 11, 12}
+            Assert.All(frmSummary.grdFound.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.Matches("^\d+$", r.Cells(intCell).Value.ToString))
+        Next
     End Sub
 
     <Fact>
