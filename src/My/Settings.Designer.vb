@@ -14,7 +14,6 @@ Namespace My
         End Property
 
         <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
-         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.ConnectionString), _
          Global.System.Configuration.DefaultSettingValueAttribute("Data Source=127.0.0.1,1433;Initial Catalog=SQLLocatorRepository;User ID=sqllocator;Password=sqllocator")> _
         Public ReadOnly Property RepositoryConnectionString() As String
             Get
