@@ -5,18 +5,13 @@
 Public Class frmExportResults
 
     Private Sub frmExportResults_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strSQL As String = "SELECT d.name FROM sys.databases d ORDER BY d.name;"
         Try
             txtFileSpec.Text = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "SearchSummary.txt")
-            Dim objReader As SqlDataReader = gExecuteQueryAndReturnDataReader(0, strSQL, gconnRepository, False, 60)
-            While objReader.Read
-                cmbDatabase.Items.Add(objReader(0).ToString)
-            End While
-            objReader.Close()
+            cmbDatabase.Items.AddRange(gListDatabases())
             If cmbDatabase.Items.Count > 0 Then cmbDatabase.SelectedIndex = 0
         Catch ex As Exception
             MsgBox("Unexpected Error - " & Err.Description, MsgBoxStyle.Critical)
-            gLogError(Me.Name, strSQL)
+            gLogError(Me.Name, "")
         End Try
     End Sub
 

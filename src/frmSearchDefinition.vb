@@ -9,17 +9,12 @@ Public Class frmSearchDefinition
     Public strShortenedSearchDefinition As String = ""
 
     Private Sub frmSearchDefinition_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim strSQL As String = "SELECT d.name FROM sys.databases d ORDER BY d.name;"
         Try
             cmbMaxSearchUnit.SelectedItem = "minutes"
-            Dim objReader As SqlDataReader = gExecuteQueryAndReturnDataReader(0, strSQL, gconnRepository, False, 60)
-            While objReader.Read
-                lstDatabases.Items.Add(objReader(0).ToString)
-            End While
-            objReader.Close()
+            lstDatabases.Items.AddRange(gListDatabases())
         Catch ex As Exception
             MsgBox("Unexpected Error - " & Err.Description, MsgBoxStyle.Critical)
-            gLogError(Me.Name, strSQL)
+            gLogError(Me.Name, "")
         End Try
     End Sub
 

@@ -92,4 +92,15 @@ Module modGlobals
         Return NewCommand(intCommandType, strSQL, conn, intTimeoutSeconds).ExecuteReader(If(boolCloseConnection, CommandBehavior.CloseConnection, CommandBehavior.Default))
     End Function
 
+    ''' <summary>The user databases of the server, by name.</summary>
+    Public Function gListDatabases() As String()
+        Dim lstNames As New List(Of String)
+        Dim objReader As SqlDataReader = gExecuteQueryAndReturnDataReader(0, "SELECT d.name FROM sys.databases d ORDER BY d.name;", gconnRepository, False, 60)
+        While objReader.Read
+            lstNames.Add(objReader(0).ToString)
+        End While
+        objReader.Close()
+        Return lstNames.ToArray
+    End Function
+
 End Module
