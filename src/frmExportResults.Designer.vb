@@ -32,6 +32,8 @@ Partial Class frmExportResults
         Me.txtFieldDelimiter = New System.Windows.Forms.TextBox()
         Me.lblReplaceDelimiter = New System.Windows.Forms.Label()
         Me.txtReplaceDelimiter = New System.Windows.Forms.TextBox()
+        Me.lblRecordDelimiter = New System.Windows.Forms.Label()
+        Me.txtRecordDelimiter = New System.Windows.Forms.TextBox()
         Me.lblDatabase = New System.Windows.Forms.Label()
         Me.cmbDatabase = New System.Windows.Forms.ComboBox()
         Me.btnOK = New System.Windows.Forms.Button()
@@ -130,9 +132,22 @@ Partial Class frmExportResults
         Me.txtReplaceDelimiter.Size = New System.Drawing.Size(40, 20)
         Me.txtReplaceDelimiter.Text = " "
         '
+        'lblRecordDelimiter
+        '
+        Me.lblRecordDelimiter.Location = New System.Drawing.Point(12, 212)
+        Me.lblRecordDelimiter.Name = "lblRecordDelimiter"
+        Me.lblRecordDelimiter.Size = New System.Drawing.Size(348, 20)
+        Me.lblRecordDelimiter.Text = "Record delimiter (empty for a line break):"
+        '
+        'txtRecordDelimiter
+        '
+        Me.txtRecordDelimiter.Location = New System.Drawing.Point(366, 210)
+        Me.txtRecordDelimiter.Name = "txtRecordDelimiter"
+        Me.txtRecordDelimiter.Size = New System.Drawing.Size(40, 20)
+        '
         'lblDatabase
         '
-        Me.lblDatabase.Location = New System.Drawing.Point(12, 212)
+        Me.lblDatabase.Location = New System.Drawing.Point(12, 240)
         Me.lblDatabase.Name = "lblDatabase"
         Me.lblDatabase.Size = New System.Drawing.Size(100, 20)
         Me.lblDatabase.Text = "Database:"
@@ -140,13 +155,13 @@ Partial Class frmExportResults
         'cmbDatabase
         '
         Me.cmbDatabase.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.cmbDatabase.Location = New System.Drawing.Point(120, 210)
+        Me.cmbDatabase.Location = New System.Drawing.Point(120, 238)
         Me.cmbDatabase.Name = "cmbDatabase"
         Me.cmbDatabase.Size = New System.Drawing.Size(286, 21)
         '
         'btnOK
         '
-        Me.btnOK.Location = New System.Drawing.Point(226, 244)
+        Me.btnOK.Location = New System.Drawing.Point(226, 272)
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Size = New System.Drawing.Size(87, 23)
         Me.btnOK.Text = "OK"
@@ -154,7 +169,7 @@ Partial Class frmExportResults
         'btnCancel
         '
         Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.btnCancel.Location = New System.Drawing.Point(319, 244)
+        Me.btnCancel.Location = New System.Drawing.Point(319, 272)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(87, 23)
         Me.btnCancel.Text = "Cancel"
@@ -163,8 +178,8 @@ Partial Class frmExportResults
         '
         Me.AcceptButton = Me.btnOK
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(420, 280)
-        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.rdoXMLFile, Me.rdoDelimitedFile, Me.rdoFixedLengthFile, Me.rdoDatabaseTables, Me.lblFileSpec, Me.txtFileSpec, Me.btnBrowse, Me.chkOneFile, Me.chkIncludeColumnHeader, Me.lblFieldDelimiter, Me.txtFieldDelimiter, Me.lblReplaceDelimiter, Me.txtReplaceDelimiter, Me.lblDatabase, Me.cmbDatabase, Me.btnOK, Me.btnCancel})
+        Me.ClientSize = New System.Drawing.Size(420, 308)
+        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.rdoXMLFile, Me.rdoDelimitedFile, Me.rdoFixedLengthFile, Me.rdoDatabaseTables, Me.lblFileSpec, Me.txtFileSpec, Me.btnBrowse, Me.chkOneFile, Me.chkIncludeColumnHeader, Me.lblFieldDelimiter, Me.txtFieldDelimiter, Me.lblReplaceDelimiter, Me.txtReplaceDelimiter, Me.lblRecordDelimiter, Me.txtRecordDelimiter, Me.lblDatabase, Me.cmbDatabase, Me.btnOK, Me.btnCancel})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
@@ -188,6 +203,8 @@ Partial Class frmExportResults
     Friend WithEvents txtFieldDelimiter As System.Windows.Forms.TextBox
     Friend WithEvents lblReplaceDelimiter As System.Windows.Forms.Label
     Friend WithEvents txtReplaceDelimiter As System.Windows.Forms.TextBox
+    Friend WithEvents lblRecordDelimiter As System.Windows.Forms.Label
+    Friend WithEvents txtRecordDelimiter As System.Windows.Forms.TextBox
     Friend WithEvents lblDatabase As System.Windows.Forms.Label
     Friend WithEvents cmbDatabase As System.Windows.Forms.ComboBox
     Friend WithEvents btnOK As System.Windows.Forms.Button

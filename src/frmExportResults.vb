@@ -35,8 +35,8 @@ Public Class frmExportResults
         gstrExportFileSpec = txtFileSpec.Text
         gboolExportOneFile = chkOneFile.Checked
         gstrExportFieldDelimiter = txtFieldDelimiter.Text
-        'Every written line ends with the system's line break, so that is the record delimiter
-        gstrExportRecordDelimiter = Environment.NewLine
+        'An empty record delimiter keeps the system's line break
+        gstrExportRecordDelimiter = If(txtRecordDelimiter.Text = "", Environment.NewLine, txtRecordDelimiter.Text)
         gstrExportReplaceDelimiter = txtReplaceDelimiter.Text
         gboolExportIncludeColumnHeader = chkIncludeColumnHeader.Checked
         gstrSaveToDatabaseName = cmbDatabase.Text

@@ -37,14 +37,14 @@ Partial Public Class frmSearchSummary
             ' fetching or broken. Because the condition uses Or rather than OrElse, both sides are
             ' evaluated, so the connection object must already exist.
             If boolCheckForAsyncResults0 = True Or connAsync0.State <> ConnectionState.Closed Then
-                cmdAsync0.Dispose()
+                cmdAsync0.Cancel()
                 boolCheckForAsyncResults0 = False
                 If connAsync0.State <> ConnectionState.Closed Then
                     connAsync0.Close()
                 End If
             End If
 
-            cmdAsync0.Dispose()
+            cmdAsync0.Cancel()
             boolCheckForAsyncResults0 = False
 
             ' The command is cancelled before its connection is closed, so the server is told to

@@ -17,8 +17,8 @@ Partial Public Class frmSearchSummary
         Dim intRowNumber As Integer
         ' Records which slot's result is being read, so the Catch block knows which slot to free.
         ' Each Case sets it before EndExecuteReader, so a failure there is traced to the right
-        ' slot.
-        Dim intQueriesStarted As Integer
+        ' slot. It stays -1 until then, so a failure before any Case frees no slot.
+        Dim intQueriesStarted As Integer = -1
         Dim datareader0 As SqlDataReader
         Dim datareader1 As SqlDataReader
         Dim datareader2 As SqlDataReader

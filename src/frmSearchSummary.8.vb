@@ -16,7 +16,7 @@ Partial Public Class frmSearchSummary
         Dim dtExportTable As DataTable
         Dim fiFileInfo As FileInfo
         Dim strStringToWriteToFile As String
-        Dim swStreamWriter As StreamWriter
+        Dim swStreamWriter As StreamWriter = Nothing
         Dim strFullFileSpec As String
         Dim strExportString As String
         ' This local shadows the intReturnCode field. It is what Finally checks: 0 means failure,
@@ -215,7 +215,7 @@ Partial Public Class frmSearchSummary
                                         End If
                                     End If
                                 Next
-                                swStreamWriter.WriteLine(strExportString)
+                                swStreamWriter.Write(strExportString & gstrExportRecordDelimiter)
                             Next
                         End If
                         For lngRowIndex = 0 To dgThisDataGridView.Rows.Count - 1
@@ -252,9 +252,8 @@ Partial Public Class frmSearchSummary
                                     End If
                                 End If
                             Next
-                            ' Each line ends with WriteLine's newline. The record delimiter only
-                            ' matters here as text removed from values.
-                            swStreamWriter.WriteLine(strExportString)
+                            ' Each record ends with the chosen record delimiter.
+                            swStreamWriter.Write(strExportString & gstrExportRecordDelimiter)
                         Next
                         ' The writer must be closed before the next grid's pass, because in
                         ' one-file mode that pass reopens the same file for append.
@@ -300,6 +299,8 @@ Partial Public Class frmSearchSummary
             ' export logs whatever value it held before.
             gLogError(Me.Name, QueryString)
             TimerExport.Enabled = False
+            ' A file export that failed part way still releases its file.
+            If swStreamWriter IsNot Nothing Then swStreamWriter.Close()
         Finally
             lblStatus.Text = "Status: Done."
             ' DateAndTime.Timer counts seconds since midnight, and CLng rounds it, so the elapsed

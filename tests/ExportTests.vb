@@ -60,6 +60,14 @@ Public Class ExportTests
         Dim strBoth = ReadLines("both.txt")
         Assert.Equal(2 + 3 + 2 + 1, strBoth.Length)
         Assert.Contains("contacts", strBoth.Last)
+
+        Save(Sub(f)
+                 f.rdoDelimitedFile.Checked = True
+                 f.txtFileSpec.Text = IO.Path.Combine(strFolder, "records.txt")
+                 f.chkOneFile.Checked = True
+                 f.txtRecordDelimiter.Text = "|"
+             End Sub)
+        Assert.Equal(strBoth, IO.File.ReadAllText(IO.Path.Combine(strFolder, "records.txt")).TrimEnd("|"c).Split("|"c))
     End Sub
 
     <Fact>
