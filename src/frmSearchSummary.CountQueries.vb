@@ -114,7 +114,7 @@ Partial Public Class frmSearchSummary
                 End If
                 ' A timeout of 0 lets the build query run without limit. The build is skipped in
                 ' archive mode.
-                intReturnCode = CInt(gExecuteQueryAndReturnNothing(0, strSQL, 0))
+                intReturnCode = gExecuteQueryAndReturnNothing(0, strSQL, 0)
             End If
             ' This check comes after the count-query build, so that build still runs when the grid
             ' is empty. The Finally block still restores the cursor on this early exit.
@@ -367,7 +367,7 @@ Partial Public Class frmSearchSummary
                 boolCheckForAsyncResults5 = True
             End If
             ' intTableCount is zero-based, so row 0 is shown as "1 out of N".
-            lblXofY.Text = "Scanning table/view: " & CStr(intTableCount + 1) & " out of " & CStr(grdFound.Rows.Count)
+            lblXofY.Text = "Scanning table/view: " & (intTableCount + 1) & " out of " & grdFound.Rows.Count
             lblXofY.Visible = True
         Catch ex As Exception
             ' CancelAsync runs before the modal message box, so it does not wait for the user to

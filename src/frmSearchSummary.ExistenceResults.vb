@@ -33,7 +33,7 @@ Partial Public Class frmSearchSummary
         ' prompt in the Catch block.
         Try
             'Update the timer label.
-            lblQueryTime.Text = "Timer: " & CStr(CLng(Microsoft.VisualBasic.Timer) - lngStartTime) & " seconds. "
+            lblQueryTime.Text = "Timer: " & (CLng(Microsoft.VisualBasic.Timer) - lngStartTime) & " seconds. "
 
             ' The estimate shows only while the estimated end is still ahead. Once that time has
             ' passed, the label is hidden rather than showing zero or a negative count. Example:
@@ -810,7 +810,7 @@ Partial Public Class frmSearchSummary
                 ' Elapsed seconds are Timer minus the start, both in seconds since midnight.
                 ' Example: a start of 3600 and a Timer of 3725.4 give CLng 3725, shown as "Timer:
                 ' 125 seconds. ".
-                lblQueryTime.Text = "Timer: " & CStr(CLng(Microsoft.VisualBasic.Timer) - lngStartTime) & " seconds. "
+                lblQueryTime.Text = "Timer: " & (CLng(Microsoft.VisualBasic.Timer) - lngStartTime) & " seconds. "
                 lblEstimate.Text = ""
                 lblEstimate.Visible = False
                 lblXofY.Text = ""

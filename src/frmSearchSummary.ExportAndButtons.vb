@@ -282,7 +282,7 @@ Partial Public Class frmSearchSummary
                     ' Me. is needed to reach the field past the local intReturnCode. The query's
                     ' result goes to the field, while the local code that Finally reads is set on
                     ' the next line.
-                    Me.intReturnCode = CInt(gExecuteQueryAndReturnNothing(0, QueryString, 0))
+                    Me.intReturnCode = gExecuteQueryAndReturnNothing(0, QueryString, 0)
                     intReturnCode = 1
                     If intReturnCode = 1 Then
                         MsgBox("Saved successfully.  Tables (NOT_FOUND_IN_TABLE/VIEW and FOUND_IN_TABLE/VIEW) are now available in the " & gstrSaveToDatabaseName & " database.", MsgBoxStyle.Information, "Saved successfully")

@@ -409,10 +409,7 @@ Partial Public Class frmSearchSummary
             ' is replaced with the current project ID.
             If gstrRepositoryDatabaseName = "tempdb" Then
                 'For search setup for search query on temp databases
-                Dim strTempDBDir As String
-                strTempDBDir = Replace(My.Resources.ProjectSearchClauseSetupTempdb, "<<PROJECTID>>", gstrProjectID)
-
-                QueryString = strTempDBDir
+                QueryString = Replace(My.Resources.ProjectSearchClauseSetupTempdb, "<<PROJECTID>>", gstrProjectID)
             Else
                 QueryString = Replace(My.Resources.ProjectSearchClauseSetup, "<<PROJECTID>>", gstrProjectID)
             End If

@@ -160,7 +160,7 @@ Partial Public Class frmSearchSummary
                     connAsync0.Open()
                 End If
 
-                With CType(cmdAsync0, SqlClient.SqlCommand)
+                With cmdAsync0
                     .Connection = connAsync0
                     .CommandType = CommandType.Text
                     ' The command object is reused across runs, so parameters left from an earlier
@@ -171,9 +171,9 @@ Partial Public Class frmSearchSummary
                     ' search time check in this tick.
                     .CommandTimeout = 0
                 End With
-                AsyncResult0 = CType(cmdAsync0, SqlClient.SqlCommand).BeginExecuteNonQuery
+                AsyncResult0 = cmdAsync0.BeginExecuteNonQuery
 
-                waitHandles(0) = AsyncResult0.AsyncWaitHandle()
+                waitHandles(0) = AsyncResult0.AsyncWaitHandle
                 boolCheckForAsyncResults0 = True
                 boolReadyToRunAsyncQuery0 = False
                 btnStop.Enabled = True
@@ -184,16 +184,15 @@ Partial Public Class frmSearchSummary
                 ' WaitAny blocks the UI thread for at most 10 ms, so the form stays responsive
                 ' while each tick polls. It returns the index of the signalled handle, which is 0
                 ' for query 0.
-                intRetVal = (System.Threading.WaitHandle.WaitAny(waitHandles, 10, False))  'wait for 10 milliseconds
+                intRetVal = System.Threading.WaitHandle.WaitAny(waitHandles, 10, False)  'wait for 10 milliseconds
                 Select Case intRetVal
                     Case 0            'strCommand0 has returned results
                         ' EndExecuteNonQuery completes the call and rethrows any SQL error from
                         ' the query, which the Catch below then handles.
-                        CType(cmdAsync0, SqlClient.SqlCommand).EndExecuteNonQuery(AsyncResult0)
+                        cmdAsync0.EndExecuteNonQuery(AsyncResult0)
                         boolCheckForAsyncResults0 = False
-                    ' 258 is WaitHandle.WaitTimeout: nothing finished within the 10 ms, and the
-                    ' next tick polls again.
-                    Case 258      'The timeout interval elapsed and no object was set to the signaled state.
+                    ' Nothing finished within the 10 ms, and the next tick polls again.
+                    Case System.Threading.WaitHandle.WaitTimeout      'The timeout interval elapsed and no object was set to the signaled state.
                         'Do nothing really
                 End Select
             End If
