@@ -305,9 +305,6 @@ Partial Public Class frmSearchSummary
                                             grdFound.Rows.Add(strDBObjectID(intTableCountQuery0), strObjectType(intTableCountQuery0), strDatabaseName(intTableCountQuery0), strOwnerName(intTableCountQuery0), strObjectName(intTableCountQuery0), strRowsCount(intTableCountQuery0), "", strSearchTextInd(intTableCountQuery0), strSearchNumericRangeInd(intTableCountQuery0), strSearchDateRangeInd(intTableCountQuery0), strCheckExistDuration(intTableCountQuery0), strGetRowCountsDuration(intTableCountQuery0), strGetDataDuration(intTableCountQuery0))
                                         End If
                                     Else
-                                        If strDBObjectID(intTableCountQuery0) = 113 Then
-                                            Console.Write("")
-                                        End If
                                         If (strObjectType(intTableCountQuery0) = "Table") And (boolIncludeViews = False) Then
                                             'Add to the Tables not found gridview
                                             grdNotFound.Rows.Add(strDBObjectID(intTableCountQuery0), strObjectType(intTableCountQuery0), strDatabaseName(intTableCountQuery0), strOwnerName(intTableCountQuery0), strObjectName(intTableCountQuery0), lngRowsCount(intTableCountQuery0), "", strSearchTextInd(intTableCountQuery0), strSearchNumericRangeInd(intTableCountQuery0), strSearchDateRangeInd(intTableCountQuery0), strCheckExistDuration(intTableCountQuery0), strGetRowCountsDuration(intTableCountQuery0), strGetDataDuration(intTableCountQuery0))
@@ -393,9 +390,6 @@ Partial Public Class frmSearchSummary
                                             grdFound.Rows.Add(strDBObjectID(intTableCountQuery1), strObjectType(intTableCountQuery1), strDatabaseName(intTableCountQuery1), strOwnerName(intTableCountQuery1), strObjectName(intTableCountQuery1), strRowsCount(intTableCountQuery1), "", strSearchTextInd(intTableCountQuery1), strSearchNumericRangeInd(intTableCountQuery1), strSearchDateRangeInd(intTableCountQuery1), strCheckExistDuration(intTableCountQuery1), strGetRowCountsDuration(intTableCountQuery1), strGetDataDuration(intTableCountQuery1))
                                         End If
                                     Else
-                                        If strDBObjectID(intTableCountQuery1) = 113 Then
-                                            Console.Write("")
-                                        End If
                                         If (strObjectType(intTableCountQuery1) = "Table") And (boolIncludeViews = False) Then
                                             'Add to the Tables not found gridview
                                             grdNotFound.Rows.Add(strDBObjectID(intTableCountQuery1), strObjectType(intTableCountQuery1), strDatabaseName(intTableCountQuery1), strOwnerName(intTableCountQuery1), strObjectName(intTableCountQuery1), lngRowsCount(intTableCountQuery1), "", strSearchTextInd(intTableCountQuery1), strSearchNumericRangeInd(intTableCountQuery1), strSearchDateRangeInd(intTableCountQuery1), strCheckExistDuration(intTableCountQuery1), strGetRowCountsDuration(intTableCountQuery1), strGetDataDuration(intTableCountQuery1))
@@ -478,9 +472,6 @@ Partial Public Class frmSearchSummary
                                             grdFound.Rows.Add(strDBObjectID(intTableCountQuery2), strObjectType(intTableCountQuery2), strDatabaseName(intTableCountQuery2), strOwnerName(intTableCountQuery2), strObjectName(intTableCountQuery2), strRowsCount(intTableCountQuery2), "", strSearchTextInd(intTableCountQuery2), strSearchNumericRangeInd(intTableCountQuery2), strSearchDateRangeInd(intTableCountQuery2), strCheckExistDuration(intTableCountQuery2), strGetRowCountsDuration(intTableCountQuery2), strGetDataDuration(intTableCountQuery2))
                                         End If
                                     Else
-                                        If strDBObjectID(intTableCountQuery2) = 113 Then
-                                            Console.Write("")
-                                        End If
                                         If (strObjectType(intTableCountQuery2) = "Table") And (boolIncludeViews = False) Then
                                             'Add to the Tables not found gridview
                                             grdNotFound.Rows.Add(strDBObjectID(intTableCountQuery2), strObjectType(intTableCountQuery2), strDatabaseName(intTableCountQuery2), strOwnerName(intTableCountQuery2), strObjectName(intTableCountQuery2), lngRowsCount(intTableCountQuery2), "", strSearchTextInd(intTableCountQuery2), strSearchNumericRangeInd(intTableCountQuery2), strSearchDateRangeInd(intTableCountQuery2), strCheckExistDuration(intTableCountQuery2), strGetRowCountsDuration(intTableCountQuery2), strGetDataDuration(intTableCountQuery2))
@@ -562,9 +553,6 @@ Partial Public Class frmSearchSummary
                                             grdFound.Rows.Add(strDBObjectID(intTableCountQuery3), strObjectType(intTableCountQuery3), strDatabaseName(intTableCountQuery3), strOwnerName(intTableCountQuery3), strObjectName(intTableCountQuery3), strRowsCount(intTableCountQuery3), "", strSearchTextInd(intTableCountQuery3), strSearchNumericRangeInd(intTableCountQuery3), strSearchDateRangeInd(intTableCountQuery3), strCheckExistDuration(intTableCountQuery3), strGetRowCountsDuration(intTableCountQuery3), strGetDataDuration(intTableCountQuery3))
                                         End If
                                     Else
-                                        If strDBObjectID(intTableCountQuery3) = 113 Then
-                                            Console.Write("")
-                                        End If
                                         If (strObjectType(intTableCountQuery3) = "Table") And (boolIncludeViews = False) Then
                                             'Add to the Tables not found gridview
                                             grdNotFound.Rows.Add(strDBObjectID(intTableCountQuery3), strObjectType(intTableCountQuery3), strDatabaseName(intTableCountQuery3), strOwnerName(intTableCountQuery3), strObjectName(intTableCountQuery3), lngRowsCount(intTableCountQuery3), "", strSearchTextInd(intTableCountQuery3), strSearchNumericRangeInd(intTableCountQuery3), strSearchDateRangeInd(intTableCountQuery3), strCheckExistDuration(intTableCountQuery3), strGetRowCountsDuration(intTableCountQuery3), strGetDataDuration(intTableCountQuery3))
@@ -646,9 +634,6 @@ Partial Public Class frmSearchSummary
                                             grdFound.Rows.Add(strDBObjectID(intTableCountQuery4), strObjectType(intTableCountQuery4), strDatabaseName(intTableCountQuery4), strOwnerName(intTableCountQuery4), strObjectName(intTableCountQuery4), strRowsCount(intTableCountQuery4), "", strSearchTextInd(intTableCountQuery4), strSearchNumericRangeInd(intTableCountQuery4), strSearchDateRangeInd(intTableCountQuery4), strCheckExistDuration(intTableCountQuery4), strGetRowCountsDuration(intTableCountQuery4), strGetDataDuration(intTableCountQuery4))
                                         End If
                                     Else
-                                        If strDBObjectID(intTableCountQuery4) = 113 Then
-                                            Console.Write("")
-                                        End If
                                         If (strObjectType(intTableCountQuery4) = "Table") And (boolIncludeViews = False) Then
                                             'Add to the Tables not found gridview
                                             grdNotFound.Rows.Add(strDBObjectID(intTableCountQuery4), strObjectType(intTableCountQuery4), strDatabaseName(intTableCountQuery4), strOwnerName(intTableCountQuery4), strObjectName(intTableCountQuery4), lngRowsCount(intTableCountQuery4), "", strSearchTextInd(intTableCountQuery4), strSearchNumericRangeInd(intTableCountQuery4), strSearchDateRangeInd(intTableCountQuery4), strCheckExistDuration(intTableCountQuery4), strGetRowCountsDuration(intTableCountQuery4), strGetDataDuration(intTableCountQuery4))
@@ -730,9 +715,6 @@ Partial Public Class frmSearchSummary
                                             grdFound.Rows.Add(strDBObjectID(intTableCountQuery5), strObjectType(intTableCountQuery5), strDatabaseName(intTableCountQuery5), strOwnerName(intTableCountQuery5), strObjectName(intTableCountQuery5), strRowsCount(intTableCountQuery5), "", strSearchTextInd(intTableCountQuery5), strSearchNumericRangeInd(intTableCountQuery5), strSearchDateRangeInd(intTableCountQuery5), strCheckExistDuration(intTableCountQuery5), strGetRowCountsDuration(intTableCountQuery5), strGetDataDuration(intTableCountQuery5))
                                         End If
                                     Else
-                                        If strDBObjectID(intTableCountQuery5) = 113 Then
-                                            Console.Write("")
-                                        End If
                                         If (strObjectType(intTableCountQuery5) = "Table") And (boolIncludeViews = False) Then
                                             'Add to the Tables not found gridview
                                             grdNotFound.Rows.Add(strDBObjectID(intTableCountQuery5), strObjectType(intTableCountQuery5), strDatabaseName(intTableCountQuery5), strOwnerName(intTableCountQuery5), strObjectName(intTableCountQuery5), lngRowsCount(intTableCountQuery5), "", strSearchTextInd(intTableCountQuery5), strSearchNumericRangeInd(intTableCountQuery5), strSearchDateRangeInd(intTableCountQuery5), strCheckExistDuration(intTableCountQuery5), strGetRowCountsDuration(intTableCountQuery5), strGetDataDuration(intTableCountQuery5))
