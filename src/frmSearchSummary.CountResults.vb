@@ -27,7 +27,7 @@ Partial Public Class frmSearchSummary
         ' slot claim the next table in grdFound and reads at most one finished result. It then
         ' wraps up when all six slots are idle, and enforces the time limit.
         Try
-            Dim strScanList As String
+            Dim strRowsToScan As String
 
             'Update the caption with the query time in seconds at the start of the query
             lblQueryTime.Text = "Timer: " & CLng(DateAndTime.Timer) - lngStartTime & " seconds. "
@@ -64,18 +64,18 @@ Partial Public Class frmSearchSummary
                     ' row. Past the last row nothing is queued, but the ready flag below is still
                     ' cleared. Once its check flag is clear too, the slot counts as idle in the
                     ' finish test.
-                    strScanList = "?"
+                    strRowsToScan = "?"
 
                     'Show the number of rows that will be searched in the current table
                     If IsNumeric(grdFound.Rows(intTableCountQuery0).Cells(5).Value.ToString) Then
                         ' Column 5 must hold a value; IsNumeric only chooses between the formatted
                         ' count and "?". FormatNumber with 0 decimals turns "1234567" into
                         ' "1,234,567" under a comma-grouping culture.
-                        strScanList = FormatNumber(grdFound.Rows(intTableCountQuery0).Cells(5).Value.ToString, 0)
+                        strRowsToScan = FormatNumber(grdFound.Rows(intTableCountQuery0).Cells(5).Value.ToString, 0)
                     End If
 
                     'Show the table being scanned
-                    lblStatus.Text = Strings.Left("Scanning " & strScanList & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
+                    lblStatus.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
                     lblStatus.Visible = True
 
                     'Queue up the query
@@ -100,15 +100,15 @@ Partial Public Class frmSearchSummary
 
                 'Check this count against the total number of tables that need to be scanned
                 If intTableCount < grdFound.Rows.Count Then
-                    strScanList = "?"
+                    strRowsToScan = "?"
 
                     'Show the number of rows that will be searched in the current table
                     If IsNumeric(grdFound.Rows(intTableCountQuery1).Cells(5).Value.ToString) Then
-                        strScanList = FormatNumber(grdFound.Rows(intTableCountQuery1).Cells(5).Value.ToString, 0)
+                        strRowsToScan = FormatNumber(grdFound.Rows(intTableCountQuery1).Cells(5).Value.ToString, 0)
                     End If
 
                     'Show the table being scanned
-                    lblStatus2.Text = Strings.Left("Scanning " & strScanList & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
+                    lblStatus2.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
                     lblStatus2.Visible = True
 
                     'Queue up the query
@@ -133,15 +133,15 @@ Partial Public Class frmSearchSummary
 
                 'Check this count against the total number of tables that need to be scanned
                 If intTableCount < grdFound.Rows.Count Then
-                    strScanList = "?"
+                    strRowsToScan = "?"
 
                     'Show the number of rows that will be searched in the current table
                     If IsNumeric(grdFound.Rows(intTableCountQuery2).Cells(5).Value.ToString) Then
-                        strScanList = FormatNumber(grdFound.Rows(intTableCountQuery2).Cells(5).Value.ToString, 0)
+                        strRowsToScan = FormatNumber(grdFound.Rows(intTableCountQuery2).Cells(5).Value.ToString, 0)
                     End If
 
                     'Show the table being scanned
-                    lblStatus3.Text = Strings.Left("Scanning " & strScanList & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
+                    lblStatus3.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
                     lblStatus3.Visible = True
 
                     'Queue up the query
@@ -166,15 +166,15 @@ Partial Public Class frmSearchSummary
 
                 'Check this count against the total number of tables that need to be scanned
                 If intTableCount < grdFound.Rows.Count Then
-                    strScanList = "?"
+                    strRowsToScan = "?"
 
                     'Show the number of rows that will be searched in the current table
                     If IsNumeric(grdFound.Rows(intTableCountQuery3).Cells(5).Value.ToString) Then
-                        strScanList = FormatNumber(grdFound.Rows(intTableCountQuery3).Cells(5).Value.ToString, 0)
+                        strRowsToScan = FormatNumber(grdFound.Rows(intTableCountQuery3).Cells(5).Value.ToString, 0)
                     End If
 
                     'Show the table being scanned
-                    lblStatus4.Text = Strings.Left("Scanning " & strScanList & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
+                    lblStatus4.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
                     lblStatus4.Visible = True
 
                     'Queue up the query
@@ -199,15 +199,15 @@ Partial Public Class frmSearchSummary
 
                 'Check this count against the total number of tables that need to be scanned
                 If intTableCount < grdFound.Rows.Count Then
-                    strScanList = "?"
+                    strRowsToScan = "?"
 
                     'Show the number of rows that will be searched in the current table
                     If IsNumeric(grdFound.Rows(intTableCountQuery4).Cells(5).Value.ToString) Then
-                        strScanList = FormatNumber(grdFound.Rows(intTableCountQuery4).Cells(5).Value.ToString, 0)
+                        strRowsToScan = FormatNumber(grdFound.Rows(intTableCountQuery4).Cells(5).Value.ToString, 0)
                     End If
 
                     'Show the table being scanned
-                    lblStatus5.Text = Strings.Left("Scanning " & strScanList & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
+                    lblStatus5.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
                     lblStatus5.Visible = True
 
                     'Queue up the query
@@ -232,15 +232,15 @@ Partial Public Class frmSearchSummary
 
                 'Check this count against the total number of tables that need to be scanned
                 If intTableCount < grdFound.Rows.Count Then
-                    strScanList = "?"
+                    strRowsToScan = "?"
 
                     'Show the number of rows that will be searched in the current table
                     If IsNumeric(grdFound.Rows(intTableCountQuery5).Cells(5).Value.ToString) Then
-                        strScanList = FormatNumber(grdFound.Rows(intTableCountQuery5).Cells(5).Value.ToString, 0)
+                        strRowsToScan = FormatNumber(grdFound.Rows(intTableCountQuery5).Cells(5).Value.ToString, 0)
                     End If
 
                     'Show the table being scanned
-                    lblStatus6.Text = Strings.Left("Scanning " & strScanList & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
+                    lblStatus6.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & grdFound.Rows(intTableCount).Cells(2).Value & "." & grdFound.Rows(intTableCount).Cells(3).Value & "." & grdFound.Rows(intTableCount).Cells(4).Value, 80)
                     lblStatus6.Visible = True
 
                     'Queue up the query

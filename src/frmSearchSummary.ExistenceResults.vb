@@ -13,12 +13,12 @@ Partial Public Class frmSearchSummary
     ''' </summary>
     Private Sub Timer4_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer4.Tick
         Dim strErrorInfo As String = ""
-        Dim strStep As String
+        Dim strRowsToScan As String
         Dim intRowNumber As Integer
         ' Records which slot's result is being read, so the Catch block knows which slot to free.
         ' Each Case sets it before EndExecuteReader, so a failure there is traced to the right
         ' slot. It stays -1 until then, so a failure before any Case frees no slot.
-        Dim intQueriesStarted As Integer = -1
+        Dim intSlotBeingRead As Integer = -1
         Dim datareader0 As SqlDataReader
         Dim datareader1 As SqlDataReader
         Dim datareader2 As SqlDataReader
@@ -27,7 +27,7 @@ Partial Public Class frmSearchSummary
         Dim datareader5 As SqlDataReader
         ' Holds the index returned by WaitAny: 0 to 5 for a finished slot, or
         ' WaitHandle.WaitTimeout when none finished.
-        Dim asyncresultCurrent As Integer
+        Dim intEventIndex As Integer
 
         ' All steps share one Try, so a failure in any slot stops the timer and leads to the
         ' prompt in the Catch block.
@@ -62,14 +62,14 @@ Partial Public Class frmSearchSummary
                     ' FormatNumber with 0 decimals groups digits by the current culture, so
                     ' 1234567 shows as "1,234,567" under en-US.
                     If IsNumeric(strRowsCount(intTableCount)) Then
-                        strStep = FormatNumber(strRowsCount(intTableCount), 0)
+                        strRowsToScan = FormatNumber(strRowsCount(intTableCount), 0)
                     Else
-                        strStep = "?"
+                        strRowsToScan = "?"
                     End If
                     ' The label text is cut to 80 characters, so long database, owner and object
                     ' names lose their end. Slot 0 reports in lblStatus, and slots 1 to 5 report
                     ' in lblStatus2 to lblStatus6.
-                    lblStatus.Text = Strings.Left("Scanning " & strStep & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
+                    lblStatus.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
                     lblStatus.Visible = True
 
                     ' The slot's object index is already stored in intTableCountQuery0 before the
@@ -93,11 +93,11 @@ Partial Public Class frmSearchSummary
                 intTableCountQuery1 = intTableCount
                 If intTableCount <= UBound(strDBObjectID) Then
                     If IsNumeric(strRowsCount(intTableCount)) Then
-                        strStep = FormatNumber(strRowsCount(intTableCount), 0)
+                        strRowsToScan = FormatNumber(strRowsCount(intTableCount), 0)
                     Else
-                        strStep = "?"
+                        strRowsToScan = "?"
                     End If
-                    lblStatus2.Text = Strings.Left("Scanning " & strStep & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
+                    lblStatus2.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
                     lblStatus2.Visible = True
 
                     Timer4LoadAsyncQueries(1)
@@ -115,11 +115,11 @@ Partial Public Class frmSearchSummary
                 intTableCountQuery2 = intTableCount
                 If intTableCount <= UBound(strDBObjectID) Then
                     If IsNumeric(strRowsCount(intTableCount)) Then
-                        strStep = FormatNumber(strRowsCount(intTableCount), 0)
+                        strRowsToScan = FormatNumber(strRowsCount(intTableCount), 0)
                     Else
-                        strStep = "?"
+                        strRowsToScan = "?"
                     End If
-                    lblStatus3.Text = Strings.Left("Scanning " & strStep & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
+                    lblStatus3.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
                     lblStatus3.Visible = True
 
                     Timer4LoadAsyncQueries(2)
@@ -137,11 +137,11 @@ Partial Public Class frmSearchSummary
                 intTableCountQuery3 = intTableCount
                 If intTableCount <= UBound(strDBObjectID) Then
                     If IsNumeric(strRowsCount(intTableCount)) Then
-                        strStep = FormatNumber(strRowsCount(intTableCount), 0)
+                        strRowsToScan = FormatNumber(strRowsCount(intTableCount), 0)
                     Else
-                        strStep = "?"
+                        strRowsToScan = "?"
                     End If
-                    lblStatus4.Text = Strings.Left("Scanning " & strStep & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
+                    lblStatus4.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
                     lblStatus4.Visible = True
 
                     Timer4LoadAsyncQueries(3)
@@ -159,11 +159,11 @@ Partial Public Class frmSearchSummary
                 intTableCountQuery4 = intTableCount
                 If intTableCount <= UBound(strDBObjectID) Then
                     If IsNumeric(strRowsCount(intTableCount)) Then
-                        strStep = FormatNumber(strRowsCount(intTableCount), 0)
+                        strRowsToScan = FormatNumber(strRowsCount(intTableCount), 0)
                     Else
-                        strStep = "?"
+                        strRowsToScan = "?"
                     End If
-                    lblStatus5.Text = Strings.Left("Scanning " & strStep & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
+                    lblStatus5.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
                     lblStatus5.Visible = True
 
                     Timer4LoadAsyncQueries(4)
@@ -181,11 +181,11 @@ Partial Public Class frmSearchSummary
                 intTableCountQuery5 = intTableCount
                 If intTableCount <= UBound(strDBObjectID) Then
                     If IsNumeric(strRowsCount(intTableCount)) Then
-                        strStep = FormatNumber(strRowsCount(intTableCount), 0)
+                        strRowsToScan = FormatNumber(strRowsCount(intTableCount), 0)
                     Else
-                        strStep = "?"
+                        strRowsToScan = "?"
                     End If
-                    lblStatus6.Text = Strings.Left("Scanning " & strStep & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
+                    lblStatus6.Text = Strings.Left("Scanning " & strRowsToScan & " rows in " & strDatabaseName(intTableCount) & "." & strOwnerName(intTableCount) & "." & strObjectName(intTableCount), 80)
                     lblStatus6.Visible = True
 
                     Timer4LoadAsyncQueries(5)
@@ -201,7 +201,7 @@ Partial Public Class frmSearchSummary
             If boolCheckForAsyncResults0 = True Or boolCheckForAsyncResults1 = True Or boolCheckForAsyncResults2 = True Or boolCheckForAsyncResults3 = True Or boolCheckForAsyncResults4 = True Or boolCheckForAsyncResults5 = True Then
                 'Checks for all running queries that are currently done processing and grab their results.
 
-                asyncresultCurrent = WaitHandle.WaitAny(PendingWaitHandles(), 10, False)
+                intEventIndex = WaitHandle.WaitAny(PendingWaitHandles(), 10, False)
 
 
                 ' WaitAny returns the position of a signalled handle in waitHandles, so
@@ -210,11 +210,11 @@ Partial Public Class frmSearchSummary
                 ' this same handler. When several queries finish together, WaitAny returns the
                 ' lowest index, so one result is read per tick and the rest are picked up on later
                 ' ticks.
-                Select Case asyncresultCurrent
+                Select Case intEventIndex
                     Case 0
                         ' Set before EndExecuteReader, so that if it throws, the Catch block frees
                         ' this slot.
-                        intQueriesStarted = 0
+                        intSlotBeingRead = 0
                         ' EndExecuteReader rethrows any error the query raised, which sends
                         ' control to the Catch block.
                         datareader0 = cmdAsync0.EndExecuteReader(AsyncResult0)
@@ -332,7 +332,7 @@ Partial Public Class frmSearchSummary
                     ' Same handling as slot 0, using cmdAsync1, intTableCountQuery1 and
                     ' lblStatus2.
                     Case 1
-                        intQueriesStarted = 1
+                        intSlotBeingRead = 1
                         datareader1 = cmdAsync1.EndExecuteReader(AsyncResult1)
                         If gboolInArchiveMode Then
                             If datareader1.HasRows Then
@@ -414,7 +414,7 @@ Partial Public Class frmSearchSummary
                     ' Same handling as slot 0, using cmdAsync2, intTableCountQuery2 and
                     ' lblStatus3.
                     Case 2
-                        intQueriesStarted = 2
+                        intSlotBeingRead = 2
                         datareader2 = cmdAsync2.EndExecuteReader(AsyncResult2)
                         If gboolInArchiveMode Then
                             If datareader2.HasRows Then
@@ -495,7 +495,7 @@ Partial Public Class frmSearchSummary
                     ' Same handling as slot 0, using cmdAsync3, intTableCountQuery3 and
                     ' lblStatus4.
                     Case 3
-                        intQueriesStarted = 3
+                        intSlotBeingRead = 3
                         datareader3 = cmdAsync3.EndExecuteReader(AsyncResult3)
                         If gboolInArchiveMode Then
                             If datareader3.HasRows Then
@@ -576,7 +576,7 @@ Partial Public Class frmSearchSummary
                     ' Same handling as slot 0, using cmdAsync4, intTableCountQuery4 and
                     ' lblStatus5.
                     Case 4
-                        intQueriesStarted = 4
+                        intSlotBeingRead = 4
                         datareader4 = cmdAsync4.EndExecuteReader(AsyncResult4)
                         If gboolInArchiveMode Then
                             If datareader4.HasRows Then
@@ -657,7 +657,7 @@ Partial Public Class frmSearchSummary
                     ' Same handling as slot 0, using cmdAsync5, intTableCountQuery5 and
                     ' lblStatus6.
                     Case 5
-                        intQueriesStarted = 5
+                        intSlotBeingRead = 5
                         datareader5 = cmdAsync5.EndExecuteReader(AsyncResult5)
                         If gboolInArchiveMode Then
                             If datareader5.HasRows Then
@@ -832,22 +832,22 @@ Partial Public Class frmSearchSummary
             If MsgBox("Unexpected Error - " & Err.Description & vbCrLf & vbCrLf & vbCrLf & "Continue Searching?", vbQuestion + vbYesNo) = vbYes Then
                 ' Each value matches the Case that set it, so only the slot being read when the
                 ' error happened is reset.
-                If intQueriesStarted = 1 Then
+                If intSlotBeingRead = 1 Then
                     boolCheckForAsyncResults1 = False
                     boolReadyToRunAsyncQuery1 = True
-                ElseIf intQueriesStarted = 2 Then
+                ElseIf intSlotBeingRead = 2 Then
                     boolCheckForAsyncResults2 = False
                     boolReadyToRunAsyncQuery2 = True
-                ElseIf intQueriesStarted = 3 Then
+                ElseIf intSlotBeingRead = 3 Then
                     boolCheckForAsyncResults3 = False
                     boolReadyToRunAsyncQuery3 = True
-                ElseIf intQueriesStarted = 4 Then
+                ElseIf intSlotBeingRead = 4 Then
                     boolCheckForAsyncResults4 = False
                     boolReadyToRunAsyncQuery4 = True
-                ElseIf intQueriesStarted = 5 Then
+                ElseIf intSlotBeingRead = 5 Then
                     boolCheckForAsyncResults5 = False
                     boolReadyToRunAsyncQuery5 = True
-                ElseIf intQueriesStarted = 0 Then
+                ElseIf intSlotBeingRead = 0 Then
                     boolCheckForAsyncResults0 = False
                     boolReadyToRunAsyncQuery0 = True
                 End If

@@ -6,8 +6,8 @@ Partial Public Class frmSearchSummary
 
     Private Sub TimerExport_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerExport.Tick
 
-        Dim lngRowIndex As Integer = 0
-        Dim lngColumnIndex As Integer
+        Dim intRowIndex As Integer = 0
+        Dim intColumnIndex As Integer
         Dim intMaxLen(0) As Integer
         Dim intPosition As Integer
         Dim intSourceDataGridView As Integer
@@ -60,32 +60,32 @@ Partial Public Class frmSearchSummary
                         dtExportTable.Dispose()
                         dtExportTable = New DataTable("ExportedRecord")
                         'build header
-                        For lngColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
-                            If IsDBNull(dgThisDataGridView.Columns(lngColumnIndex).HeaderText) Then
+                        For intColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
+                            If IsDBNull(dgThisDataGridView.Columns(intColumnIndex).HeaderText) Then
                                 ' DataColumnCollection gives an empty-named column a default name
                                 ' such as Column1 or Column2. Without headers, the XML elements
                                 ' take those names.
                                 dtExportTable.Columns.Add("", GetType(String))
-                            ElseIf dgThisDataGridView.Columns(lngColumnIndex).HeaderText = vbNullString Then
+                            ElseIf dgThisDataGridView.Columns(intColumnIndex).HeaderText = vbNullString Then
                                 dtExportTable.Columns.Add("", GetType(String))
                             ElseIf gboolExportIncludeColumnHeader = True Then
                                 ' If two grid columns share the same header text, Add throws. The
                                 ' export then ends in the Catch block.
-                                dtExportTable.Columns.Add(dgThisDataGridView.Columns(lngColumnIndex).HeaderText.ToString, GetType(String))
+                                dtExportTable.Columns.Add(dgThisDataGridView.Columns(intColumnIndex).HeaderText.ToString, GetType(String))
                             Else
                                 dtExportTable.Columns.Add("", GetType(String))
                             End If
                         Next
-                        For lngRowIndex = 0 To dgThisDataGridView.Rows.Count - 1
+                        For intRowIndex = 0 To dgThisDataGridView.Rows.Count - 1
                             'add each row
                             drDataRow = dtExportTable.NewRow
-                            For lngColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
-                                If IsDBNull(dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value) Then
-                                    drDataRow(lngColumnIndex - 1) = ""
-                                ElseIf dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value = vbNullString Then
-                                    drDataRow(lngColumnIndex - 1) = ""
+                            For intColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
+                                If IsDBNull(dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value) Then
+                                    drDataRow(intColumnIndex - 1) = ""
+                                ElseIf dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value = vbNullString Then
+                                    drDataRow(intColumnIndex - 1) = ""
                                 Else
-                                    drDataRow(lngColumnIndex - 1) = dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value.ToString
+                                    drDataRow(intColumnIndex - 1) = dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value.ToString
                                 End If
                             Next
                             dtExportTable.Rows.Add(drDataRow)
@@ -136,28 +136,28 @@ Partial Public Class frmSearchSummary
                         If gstrExportFormat = "FixedLengthFile" Then
                             'get widths
                             ReDim intMaxLen(dgThisDataGridView.Columns.Count - 1)
-                            For lngRowIndex = 0 To dgThisDataGridView.Rows.Count - 1
-                                For lngColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
-                                    If IsDBNull(dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value) Then
-                                    ElseIf dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value = vbNullString Then
+                            For intRowIndex = 0 To dgThisDataGridView.Rows.Count - 1
+                                For intColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
+                                    If IsDBNull(dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value) Then
+                                    ElseIf dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value = vbNullString Then
                                     Else
                                         ' A column's fixed width is the longest value in any row
                                         ' or the column name, whichever is longer. For example,
                                         ' values "dbo" and "Sales" under the name "Schema" give a
                                         ' width of 6. Padding to this width never cuts the value
                                         ' it was measured from.
-                                        If intMaxLen(lngColumnIndex) < Len(dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value.ToString) Then
-                                            intMaxLen(lngColumnIndex) = Len(dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value.ToString)
+                                        If intMaxLen(intColumnIndex) < Len(dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value.ToString) Then
+                                            intMaxLen(intColumnIndex) = Len(dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value.ToString)
                                         End If
                                     End If
                                 Next
                             Next
-                            For lngColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
-                                If IsDBNull(dgThisDataGridView.Columns(lngColumnIndex).Name) Then
-                                ElseIf dgThisDataGridView.Columns(lngColumnIndex).Name = vbNullString Then
+                            For intColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
+                                If IsDBNull(dgThisDataGridView.Columns(intColumnIndex).Name) Then
+                                ElseIf dgThisDataGridView.Columns(intColumnIndex).Name = vbNullString Then
                                 Else
-                                    If intMaxLen(lngColumnIndex) < Len(dgThisDataGridView.Columns(lngColumnIndex).Name.ToString) Then
-                                        intMaxLen(lngColumnIndex) = Len(dgThisDataGridView.Columns(lngColumnIndex).Name.ToString)
+                                    If intMaxLen(intColumnIndex) < Len(dgThisDataGridView.Columns(intColumnIndex).Name.ToString) Then
+                                        intMaxLen(intColumnIndex) = Len(dgThisDataGridView.Columns(intColumnIndex).Name.ToString)
                                     End If
                                 End If
                             Next
@@ -168,14 +168,14 @@ Partial Public Class frmSearchSummary
                             For intPosition = 0 To 1
                                 'think of the top two rows as the column header, underneath the column header
                                 strExportString = ""
-                                For lngColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
+                                For intColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
                                     If intPosition = 0 Then
-                                        If IsDBNull(dgThisDataGridView.Columns(lngColumnIndex).Name) Then
+                                        If IsDBNull(dgThisDataGridView.Columns(intColumnIndex).Name) Then
                                             strStringToWriteToFile = ""
-                                        ElseIf dgThisDataGridView.Columns(lngColumnIndex).Name = vbNullString Then
+                                        ElseIf dgThisDataGridView.Columns(intColumnIndex).Name = vbNullString Then
                                             strStringToWriteToFile = ""
                                         Else
-                                            strStringToWriteToFile = dgThisDataGridView.Columns(lngColumnIndex).Name.ToString
+                                            strStringToWriteToFile = dgThisDataGridView.Columns(intColumnIndex).Name.ToString
                                         End If
                                         If InStr(strStringToWriteToFile, gstrExportFieldDelimiter) > 0 Or InStr(strStringToWriteToFile, gstrExportRecordDelimiter) > 0 Then
                                             strStringToWriteToFile = Replace(strStringToWriteToFile, gstrExportFieldDelimiter, gstrExportReplaceDelimiter)
@@ -187,10 +187,10 @@ Partial Public Class frmSearchSummary
                                         ' space before the next column. A width of 6 gives "=====
                                         ' ". A width of 0 gives an empty string, so that column
                                         ' takes no space.
-                                        If intMaxLen(lngColumnIndex) > 0 Then
-                                            strStringToWriteToFile = StrDup(intMaxLen(lngColumnIndex) - 1, "=")
+                                        If intMaxLen(intColumnIndex) > 0 Then
+                                            strStringToWriteToFile = StrDup(intMaxLen(intColumnIndex) - 1, "=")
                                         Else
-                                            strStringToWriteToFile = StrDup(intMaxLen(lngColumnIndex), "=")
+                                            strStringToWriteToFile = StrDup(intMaxLen(intColumnIndex), "=")
                                         End If
                                     Else
                                         ' In delimited mode every column's underline is the same
@@ -198,9 +198,9 @@ Partial Public Class frmSearchSummary
                                         strStringToWriteToFile = "===="
                                     End If
                                     'write to file
-                                    If lngColumnIndex = 1 Then
+                                    If intColumnIndex = 1 Then
                                         If gstrExportFormat = "FixedLengthFile" Then
-                                            strExportString = Strings.Left(strStringToWriteToFile & Space(intMaxLen(lngColumnIndex)), intMaxLen(lngColumnIndex))
+                                            strExportString = Strings.Left(strStringToWriteToFile & Space(intMaxLen(intColumnIndex)), intMaxLen(intColumnIndex))
                                         Else
                                             strExportString = strStringToWriteToFile
                                         End If
@@ -209,7 +209,7 @@ Partial Public Class frmSearchSummary
                                             ' In fixed-length mode no field delimiter is written.
                                             ' Columns are set apart only by padding each field to
                                             ' its width.
-                                            strExportString = strExportString & Strings.Left(strStringToWriteToFile & Space(intMaxLen(lngColumnIndex)), intMaxLen(lngColumnIndex))
+                                            strExportString = strExportString & Strings.Left(strStringToWriteToFile & Space(intMaxLen(intColumnIndex)), intMaxLen(intColumnIndex))
                                         Else
                                             strExportString = strExportString & gstrExportFieldDelimiter & strStringToWriteToFile
                                         End If
@@ -218,17 +218,17 @@ Partial Public Class frmSearchSummary
                                 swStreamWriter.Write(strExportString & gstrExportRecordDelimiter)
                             Next
                         End If
-                        For lngRowIndex = 0 To dgThisDataGridView.Rows.Count - 1
+                        For intRowIndex = 0 To dgThisDataGridView.Rows.Count - 1
                             'add each row
                             strExportString = ""
-                            For lngColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
+                            For intColumnIndex = 1 To dgThisDataGridView.Columns.Count - 1
                                 'read datagrid
-                                If IsDBNull(dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value) Then
+                                If IsDBNull(dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value) Then
                                     strStringToWriteToFile = ""
-                                ElseIf dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value = vbNullString Then
+                                ElseIf dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value = vbNullString Then
                                     strStringToWriteToFile = ""
                                 Else
-                                    strStringToWriteToFile = dgThisDataGridView.Rows(lngRowIndex).Cells(lngColumnIndex).Value.ToString
+                                    strStringToWriteToFile = dgThisDataGridView.Rows(intRowIndex).Cells(intColumnIndex).Value.ToString
                                 End If
                                 ' Delimiter characters inside a value are replaced before the
                                 ' field is padded or joined, so a value cannot split a field or a
@@ -238,15 +238,15 @@ Partial Public Class frmSearchSummary
                                     strStringToWriteToFile = Replace(strStringToWriteToFile, gstrExportRecordDelimiter, gstrExportReplaceDelimiter)
                                 End If
                                 'write to file
-                                If lngColumnIndex = 1 Then
+                                If intColumnIndex = 1 Then
                                     If gstrExportFormat = "FixedLengthFile" Then
-                                        strExportString = Strings.Left(strStringToWriteToFile & Space(intMaxLen(lngColumnIndex)), intMaxLen(lngColumnIndex))
+                                        strExportString = Strings.Left(strStringToWriteToFile & Space(intMaxLen(intColumnIndex)), intMaxLen(intColumnIndex))
                                     Else
                                         strExportString = strStringToWriteToFile
                                     End If
                                 Else
                                     If gstrExportFormat = "FixedLengthFile" Then
-                                        strExportString = strExportString & Strings.Left(strStringToWriteToFile & Space(intMaxLen(lngColumnIndex)), intMaxLen(lngColumnIndex))
+                                        strExportString = strExportString & Strings.Left(strStringToWriteToFile & Space(intMaxLen(intColumnIndex)), intMaxLen(intColumnIndex))
                                     Else
                                         strExportString = strExportString & gstrExportFieldDelimiter & strStringToWriteToFile
                                     End If
