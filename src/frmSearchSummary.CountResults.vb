@@ -606,7 +606,7 @@ Partial Public Class frmSearchSummary
 
             'Terminate this form if the user has limited the number of minutes to run the query/scan
             'Once the scan interval expires, the while loop is delayed until all queries are canceled
-            If FrmSearchDefinition.chkMaxSearch.Checked Then
+            If frmSearchDefinition.chkMaxSearch.Checked Then
 
                 ' This runs after the finish block. A search that has just completed has its
                 ' connections closed and its check flags clear, so it is not reported as stopped.

@@ -34,8 +34,8 @@ Partial Public Class frmSearchSummary
             ProgressBar1.Visible = True
 
             'These changes to the code prevent the Check for existence from running when the date filter is turned off.
-            If FrmSearchDefinition.rdoSearchText.Checked = True Then
-                If FrmSearchDefinition.chkDateFilter.Checked = True Then
+            If frmSearchDefinition.rdoSearchText.Checked = True Then
+                If frmSearchDefinition.chkDateFilter.Checked = True Then
                     ' The flags are compared as the strings "1" and "0", so any other value, such
                     ' as an empty string, matches no branch. When no branch matches,
                     ' lngEstimateEndTime keeps the value set for an earlier table.
@@ -53,8 +53,8 @@ Partial Public Class frmSearchSummary
                         lngEstimateEndTime = CLng(CLng(Microsoft.VisualBasic.Timer) + CDbl(strCheckExistDuration(intTableCount)))
                     End If
                 End If
-            ElseIf FrmSearchDefinition.rdoSearchNumbers.Checked = True Then
-                If FrmSearchDefinition.chkDateFilter.Checked = True Then
+            ElseIf frmSearchDefinition.rdoSearchNumbers.Checked = True Then
+                If frmSearchDefinition.chkDateFilter.Checked = True Then
                     If strSearchNumericRangeInd(intTableCount) = "1" And strSearchDateRangeInd(intTableCount) = "1" Then '1 - 0 - 1
                         If Not strCheckExistDuration(intTableCount) = "" Then
                             lngEstimateEndTime = CLng(CLng(Microsoft.VisualBasic.Timer) + CDbl(strCheckExistDuration(intTableCount)))
@@ -65,7 +65,7 @@ Partial Public Class frmSearchSummary
                         lngEstimateEndTime = CLng(CLng(Microsoft.VisualBasic.Timer) + CDbl(strCheckExistDuration(intTableCount)))
                     End If
                 End If
-            ElseIf FrmSearchDefinition.rdoSearchDates.Checked = True Then
+            ElseIf frmSearchDefinition.rdoSearchDates.Checked = True Then
                 ' A date search needs the date flag set and both the text and numeric flags
                 ' cleared for the table.
                 If strSearchDateRangeInd(intTableCount) = "1" And strSearchTextInd(intTableCount) = "0" And strSearchNumericRangeInd(intTableCount) = "0" Then '0-0-1

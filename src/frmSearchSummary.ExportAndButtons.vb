@@ -383,7 +383,7 @@ Partial Public Class frmSearchSummary
         End Try
     End Sub
 
-    Private Sub btnSaveToFiles_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExport.Click
+    Private Sub btnExport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExport.Click
         Try
             If boolCheckForAsyncResults0 = True Or connAsync0.State = ConnectionState.Open Or boolCheckForAsyncResults1 = True Or connAsync1.State = ConnectionState.Open Or boolCheckForAsyncResults2 = True Or connAsync2.State = ConnectionState.Open Or boolCheckForAsyncResults3 = True Or connAsync3.State = ConnectionState.Open Or boolCheckForAsyncResults4 = True Or connAsync4.State = ConnectionState.Open Or boolCheckForAsyncResults5 = True Or connAsync5.State = ConnectionState.Open Or Timer4.Enabled Or Timer6.Enabled Then
                 Select Case MsgBox("A query is still running in the background.  Stopping it is harmless.  Would you like to stop the query?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Stop Search")
@@ -459,7 +459,7 @@ Partial Public Class frmSearchSummary
 
     End Sub
 
-    Private Sub frmSearchResultsSummary_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
+    Private Sub frmSearchSummary_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
         ResizeControls()
     End Sub
 

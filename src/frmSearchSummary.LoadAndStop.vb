@@ -212,12 +212,12 @@ Partial Public Class frmSearchSummary
     ''' Prepares the grids and status area, runs the project setup query, then hands off to Timer1
     ''' for a normal search or Timer2 for an archive search.
     ''' </summary>
-    Private Sub frmSearchResultsSummary_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSearchSummary_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Try
             ' The shortened search definition is appended to the designer title each time the form
             ' loads.
-            Me.Text = Me.Text & " (" & FrmSearchDefinition.strShortenedSearchDefinition & ")"
+            Me.Text = Me.Text & " (" & frmSearchDefinition.strShortenedSearchDefinition & ")"
 
             'Initialize async timers
             Timer1.Interval = 10
@@ -419,11 +419,11 @@ Partial Public Class frmSearchSummary
             gboolError = CBool(gExecuteQueryAndReturnNothing(0, QueryString, 60))
 
             'ensure any scheduled searches are run at the correct day/time
-            If FrmSearchDefinition.chkSchedule.Checked = True Then
+            If frmSearchDefinition.chkSchedule.Checked = True Then
                 ' The schedule is set only when scheduling is checked. Otherwise dateSchedule
                 ' keeps its earlier value.
-                dateSchedule = FrmSearchDefinition.pickerScheduleDate.Text & " " & _
-                    FrmSearchDefinition.pickerScheduleTime.Text
+                dateSchedule = frmSearchDefinition.pickerScheduleDate.Text & " " & _
+                    frmSearchDefinition.pickerScheduleTime.Text
             End If
 
             ResetSearchRunDuration()

@@ -22,15 +22,15 @@ Partial Public Class frmSearchSummary
     Private Sub ResetSearchRunDuration()
         Try
             'This Sub will re-set the Max Search Time from NOW
-            If FrmSearchDefinition.chkMaxSearch.Checked = True Then
+            If frmSearchDefinition.chkMaxSearch.Checked = True Then
                 ' Any unit text other than these three leaves dateMaxSearchTime as it was.
-                Select Case FrmSearchDefinition.cmbMaxSearchUnit.SelectedItem
+                Select Case frmSearchDefinition.cmbMaxSearchUnit.SelectedItem
                     Case "minutes"
-                        dateMaxSearchTime = DateAdd(DateInterval.Minute, FrmSearchDefinition.numMaxSearchQuantity.Value, Now)
+                        dateMaxSearchTime = DateAdd(DateInterval.Minute, frmSearchDefinition.numMaxSearchQuantity.Value, Now)
                     Case "hours"
-                        dateMaxSearchTime = DateAdd(DateInterval.Hour, FrmSearchDefinition.numMaxSearchQuantity.Value, Now)
+                        dateMaxSearchTime = DateAdd(DateInterval.Hour, frmSearchDefinition.numMaxSearchQuantity.Value, Now)
                     Case "seconds"
-                        dateMaxSearchTime = DateAdd(DateInterval.Second, FrmSearchDefinition.numMaxSearchQuantity.Value, Now)
+                        dateMaxSearchTime = DateAdd(DateInterval.Second, frmSearchDefinition.numMaxSearchQuantity.Value, Now)
                 End Select
             End If
 
@@ -88,12 +88,12 @@ Partial Public Class frmSearchSummary
 
     End Sub
 
-    Private Sub grdFoundAvailable_RowsAdded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsAddedEventArgs) Handles grdFound.RowsAdded
+    Private Sub grdFound_RowsAdded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsAddedEventArgs) Handles grdFound.RowsAdded
         ' The layout is recalculated whenever either grid gains or loses rows.
         ResizeControls()
     End Sub
 
-    Private Sub grdFoundAvailable_RowsRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles grdFound.RowsRemoved
+    Private Sub grdFound_RowsRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles grdFound.RowsRemoved
         ResizeControls()
     End Sub
 
@@ -119,7 +119,7 @@ Partial Public Class frmSearchSummary
 
             If boolScheduledRunStarted = False Then
                 'Check if we need to postpone this search
-                If FrmSearchDefinition.chkSchedule.Checked = True Then
+                If frmSearchDefinition.chkSchedule.Checked = True Then
                     ' While waiting for the scheduled time, the tick exits here, so the max search
                     ' time check further down is not reached until the search has started.
                     If Now < dateSchedule Then
@@ -214,7 +214,7 @@ Partial Public Class frmSearchSummary
 
             End If
 
-            If FrmSearchDefinition.chkMaxSearch.Checked = True Then
+            If frmSearchDefinition.chkMaxSearch.Checked = True Then
                 'Check if we exceeded the original Max Search Time
                 If Now > dateMaxSearchTime Then
                     'If Async queries were started, then stop them
