@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 and 10: frmMain lists the saved searches and opens one from its stored results.</summary>
+''' <summary>frmMain lists the saved searches and opens one from its stored results.</summary>
 Public Class ArchiveTests
 
     Public Sub New()

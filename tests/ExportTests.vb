@@ -1,4 +1,4 @@
-''' <summary>Job 8: Save Summaries As writes each format.</summary>
+''' <summary>Save Summaries As writes each format.</summary>
 Public Class ExportTests
 
     ReadOnly strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "SQLLocatorExport")

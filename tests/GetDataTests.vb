@@ -1,4 +1,4 @@
-''' <summary>Job 7: Get Data shows the rows of the chosen found objects that match the search.</summary>
+''' <summary>Get Data shows the rows of the chosen found objects that match the search.</summary>
 Public Class GetDataTests
 
     Public Sub New()

@@ -1,4 +1,4 @@
-''' <summary>Job 6: Get Row Counts fills "Rows Found".</summary>
+''' <summary>Get Row Counts fills "Rows Found".</summary>
 Public Class RowCountTests
 
     Public Sub New()

@@ -1,4 +1,4 @@
-''' <summary>Jobs 1 to 5, 9, 11, 12 and 13: start, search, schedule, time limit, Stop, total rows, size.</summary>
+''' <summary>Start, search, schedule, time limit, Stop, total rows, size.</summary>
 Public Class SearchTests
 
     Public Sub New()
