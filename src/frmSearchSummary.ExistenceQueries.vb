@@ -217,14 +217,20 @@ Partial Public Class frmSearchSummary
     End Sub
 
     ''' <summary>
-    ''' waitHandles with a never-signalled handle in each slot that has no query out, so WaitAny
-    ''' returns only a slot whose result is still to be read.
+    ''' One handle for each slot that nothing ever signals, made once and kept apart because WaitAny
+    ''' may refuse a handle given twice.
+    ''' </summary>
+    Private ReadOnly waitHandlesNeverSignalled() As System.Threading.WaitHandle = {New System.Threading.ManualResetEvent(False), New System.Threading.ManualResetEvent(False), New System.Threading.ManualResetEvent(False), New System.Threading.ManualResetEvent(False), New System.Threading.ManualResetEvent(False), New System.Threading.ManualResetEvent(False)}
+
+    ''' <summary>
+    ''' waitHandles with the slot's never-signalled handle in each slot that has no query out, so
+    ''' WaitAny returns only a slot whose result is still to be read.
     ''' </summary>
     Private Function PendingWaitHandles() As System.Threading.WaitHandle()
         Dim boolPending() As Boolean = {boolCheckForAsyncResults0, boolCheckForAsyncResults1, boolCheckForAsyncResults2, boolCheckForAsyncResults3, boolCheckForAsyncResults4, boolCheckForAsyncResults5}
         Dim waitHandlesPending(UBound(waitHandles)) As System.Threading.WaitHandle
         For intSlot As Integer = 0 To UBound(waitHandles)
-            waitHandlesPending(intSlot) = If(boolPending(intSlot), waitHandles(intSlot), New System.Threading.ManualResetEvent(False))
+            waitHandlesPending(intSlot) = If(boolPending(intSlot), waitHandles(intSlot), waitHandlesNeverSignalled(intSlot))
         Next
         Return waitHandlesPending
     End Function
